@@ -48,6 +48,32 @@ Public Class fmxmod
     ''' </summary>
     Dim lastBikePos As Vector3
 
+    Public Sub New()
+        modelBike = New Model("sanchez")
+        Animset = New AnimationSet("fmx")
+
+        superman = "superman"
+        cordova = "cordova"
+        shaolin = "shaolin"
+        tsunami = "tsunami"
+        lazyboy = "lazyboy"
+        dead_body = "dead_body"
+        striper = "striper"
+        cliffhanger = "cliffhanger"
+        chest_air = "chest_air"
+        rocksolid = "rocksolid"
+        hart_attack = "hart_attack"
+        double_seat_grab = "double_seat_grab"
+        indian_seat_grab = "indian_seat_grab"
+        onehand_indian_seat_grab = "onehand_indian_seat_grab"
+        superman_seat_grab_indian = "superman_seat_grab_indian"
+        volt = "volt"
+        scorpion = "scorpion"
+        specialflip = "specialflip"
+
+        AddHandler Tick, AddressOf general_tick
+    End Sub
+
     Public Sub keyUp(ByVal sender As Object, ByVal e As GTA.KeyEventArgs)
     End Sub
 
