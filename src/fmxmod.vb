@@ -158,7 +158,6 @@ Public Class fmxmod
                 ' centre test cannot end a trick on the tick it starts.
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, superman, 16, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, superman)
                     Wait(200)
                 End If
 
@@ -183,7 +182,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D2)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, cordova, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, cordova)
                     Wait(200)
                 End If
 
@@ -202,7 +200,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D3)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, shaolin, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, shaolin)
                     Wait(200)
                 End If
 
@@ -221,7 +218,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D4)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, tsunami, 16, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, tsunami)
                     Wait(200)
                 End If
 
@@ -239,7 +235,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D5)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, lazyboy, 8, CType(1, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, lazyboy)
                     Wait(200)
                 End If
 
@@ -260,7 +255,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D6)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, dead_body, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, dead_body)
                     Wait(200)
                 End If
 
@@ -279,7 +273,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D7)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, striper, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, striper)
                     Wait(200)
                 End If
 
@@ -297,7 +290,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D8)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, cliffhanger, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, cliffhanger)
                     Wait(200)
                 End If
 
@@ -315,7 +307,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D9)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, chest_air, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, chest_air)
                     Wait(200)
                 End If
 
@@ -334,7 +325,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.D0)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, rocksolid, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, rocksolid)
                     Wait(200)
                 End If
 
@@ -353,7 +343,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.Q)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, hart_attack, 16, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, hart_attack)
                     Wait(200)
                 End If
 
@@ -372,7 +361,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.E)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, double_seat_grab, 16, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, double_seat_grab)
                     Wait(200)
                 End If
 
@@ -390,7 +378,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.R)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, indian_seat_grab, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, indian_seat_grab)
                     Wait(200)
                 End If
 
@@ -409,7 +396,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.T)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, onehand_indian_seat_grab, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, onehand_indian_seat_grab)
                     Wait(200)
                 End If
 
@@ -428,7 +414,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.Y)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, superman_seat_grab_indian, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, superman_seat_grab_indian)
                     Wait(200)
                 End If
 
@@ -447,7 +432,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.U)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, volt, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, volt)
                     Wait(200)
                 End If
 
@@ -465,7 +449,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.I)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, scorpion, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, scorpion)
                     Wait(200)
                 End If
 
@@ -483,7 +466,6 @@ Public Class fmxmod
             ElseIf (GTA.Game.isKeyPressed(Keys.O)) Then
                 If (distGroundInBetween > 2) Then
                     Player.Character.Animation.Play(Animset, specialflip, 8, CType(8, GTA.AnimationFlags))
-                    Player.Character.Animation.WaitUntilFinished(Animset, specialflip)
                     Wait(200)
                 End If
 

@@ -30,6 +30,7 @@ Public Class FmxmodTests
         Assert.Equal("superman", rider.Animation.Name)
         Assert.Equal(16.0F, rider.Animation.Speed)
         Assert.Equal(8, CInt(rider.Animation.Flags))
+        Assert.True(rider.Animation.isPlaying(New AnimationSet("fmx"), "superman"))
 
         rider.Animation.Time = 0.5
         script.DoTick()
