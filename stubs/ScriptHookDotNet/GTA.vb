@@ -114,11 +114,6 @@ Namespace GTA
         Public Function GetCurrentAnimationTime(ByVal animSet As AnimationSet, ByVal name As String) As Double
             Return If(SetName = animSet.Name AndAlso Me.Name = name, Time, 0)
         End Function
-
-        ''' <summary>Returns once the animation has run to its end, as the script waits that long.</summary>
-        Public Sub WaitUntilFinished(ByVal animSet As AnimationSet, ByVal name As String)
-            If isPlaying(animSet, name) Then Time = 1
-        End Sub
     End Class
 
     Public Class Model
