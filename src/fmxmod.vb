@@ -97,8 +97,8 @@ Public Class fmxmod
 
         If isPlayerRidingBike Then
 
-            Dim frontLeft, backRight As Vector3
-            Dim heightFrontLeft, heightBackRight As Single
+            Dim front, back As Vector3
+            Dim heightFront, heightBack As Single
             Dim distGroundInBetween As Double
             Dim cache As Vector3
             ' power is set to 10 for the push and 0 when the key combination is not held.
@@ -106,13 +106,13 @@ Public Class fmxmod
 
             ' These are points ahead of and behind the bike centre in the bike's own frame.
             ' Comparing their two heights shows a nose-down or tail-down attitude.
-            frontLeft = Vehicle.GetOffsetPosition(Vector3.RelativeFront)
-            backRight = Vehicle.GetOffsetPosition(Vector3.RelativeBack)
+            front = Vehicle.GetOffsetPosition(Vector3.RelativeFront)
+            back = Vehicle.GetOffsetPosition(Vector3.RelativeBack)
 
             ' Abs keeps the height positive whichever side of the found ground the point is on, so
             ' the 0.7 and 2 limits hold both ways.
-            heightFrontLeft = System.Math.Abs(frontLeft.Z - frontLeft.ToGround.Z)
-            heightBackRight = System.Math.Abs(backRight.Z - backRight.ToGround.Z)
+            heightFront = System.Math.Abs(front.Z - front.ToGround.Z)
+            heightBack = System.Math.Abs(back.Z - back.ToGround.Z)
 
             ' This is the distance from the bike centre to the ground straight below. It is used
             ' for both the 2 start limit and the 1.7 crash limit.
@@ -140,7 +140,7 @@ Public Class fmxmod
                 ' other end is above 2 (nose- or tail-first touchdown), or the bike centre under
                 ' 1.7. For example, front 0.5 and back 2.4 crashes, while front 1.0, back 1.2 and
                 ' centre 1.8 does not. The same test is repeated for every trick below.
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     ' The rider is thrown along the bike's travel since the last tick, scaled by
                     ' its speed, with one unit of downward push added. For example, moving along
                     ' +X at speed 20 gives (20, 0, -1).
@@ -173,7 +173,7 @@ Public Class fmxmod
 
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, cordova)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -191,7 +191,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, shaolin) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, shaolin)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -209,7 +209,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, tsunami) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, tsunami)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -226,7 +226,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, lazyboy) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, lazyboy)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -246,7 +246,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, dead_body) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, dead_body)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -264,7 +264,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, striper) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, striper)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -281,7 +281,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, cliffhanger) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, cliffhanger)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -298,7 +298,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, chest_air) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, chest_air)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -316,7 +316,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, rocksolid) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, rocksolid)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -334,7 +334,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, hart_attack) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, hart_attack)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -352,7 +352,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, double_seat_grab) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, double_seat_grab)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -369,7 +369,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, indian_seat_grab) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, indian_seat_grab)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -387,7 +387,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, onehand_indian_seat_grab) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, onehand_indian_seat_grab)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -405,7 +405,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, superman_seat_grab_indian) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, superman_seat_grab_indian)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -423,7 +423,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, volt) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, volt)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -440,7 +440,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, scorpion) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, scorpion)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
@@ -457,7 +457,7 @@ Public Class fmxmod
             If Player.Character.Animation.isPlaying(Animset, specialflip) Then
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, specialflip)
 
-                If currentTime < 0.9 AndAlso ((heightFrontLeft <= 0.7 AndAlso heightBackRight > 2) OrElse (heightBackRight <= 0.7 AndAlso heightFrontLeft > 2) OrElse distGroundInBetween < 1.7) Then
+                If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
                     cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
