@@ -100,7 +100,7 @@ Public Class fmxmod
             Dim front, back As Vector3
             Dim heightFront, heightBack As Single
             Dim distGroundInBetween As Double
-            Dim cache As Vector3
+            Dim throwForce As Vector3
             ' power is set to 10 for the push and 0 when the key combination is not held.
             Dim power As Double
 
@@ -144,13 +144,13 @@ Public Class fmxmod
                     ' The rider is thrown along the bike's travel since the last tick, scaled by
                     ' its speed, with one unit of downward push added. For example, moving along
                     ' +X at speed 20 gives (20, 0, -1).
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     ' Tasks are cleared before the ragdoll so the running stunt animation is not
                     ' left holding the rider on the bike. The force is applied after the ragdoll
                     ' so it acts on the loose body.
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D1)) Then
                 ' This is reached only when this trick is not already playing, so holding the key
@@ -174,10 +174,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, cordova)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D2)) Then
                 If (distGroundInBetween > 2) Then
@@ -192,10 +192,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, shaolin)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D3)) Then
                 If (distGroundInBetween > 2) Then
@@ -210,10 +210,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, tsunami)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D4)) Then
                 If (distGroundInBetween > 2) Then
@@ -227,10 +227,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, lazyboy)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D5)) Then
                 If (distGroundInBetween > 2) Then
@@ -247,10 +247,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, dead_body)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D6)) Then
                 If (distGroundInBetween > 2) Then
@@ -265,10 +265,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, striper)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D7)) Then
                 If (distGroundInBetween > 2) Then
@@ -282,10 +282,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, cliffhanger)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D8)) Then
                 If (distGroundInBetween > 2) Then
@@ -299,10 +299,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, chest_air)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D9)) Then
                 If (distGroundInBetween > 2) Then
@@ -317,10 +317,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, rocksolid)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.D0)) Then
                 If (distGroundInBetween > 2) Then
@@ -335,10 +335,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, hart_attack)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.Q)) Then
                 If (distGroundInBetween > 2) Then
@@ -353,10 +353,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, double_seat_grab)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.E)) Then
                 If (distGroundInBetween > 2) Then
@@ -370,10 +370,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, indian_seat_grab)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.R)) Then
                 If (distGroundInBetween > 2) Then
@@ -388,10 +388,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, onehand_indian_seat_grab)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.T)) Then
                 If (distGroundInBetween > 2) Then
@@ -406,10 +406,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, superman_seat_grab_indian)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.Y)) Then
                 If (distGroundInBetween > 2) Then
@@ -424,10 +424,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, volt)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.U)) Then
                 If (distGroundInBetween > 2) Then
@@ -441,10 +441,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, scorpion)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.I)) Then
                 If (distGroundInBetween > 2) Then
@@ -458,10 +458,10 @@ Public Class fmxmod
                 Dim currentTime As Double = Player.Character.Animation.GetCurrentAnimationTime(Animset, specialflip)
 
                 If currentTime < 0.9 AndAlso ((heightFront <= 0.7 AndAlso heightBack > 2) OrElse (heightBack <= 0.7 AndAlso heightFront > 2) OrElse distGroundInBetween < 1.7) Then
-                    cache = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
+                    throwForce = Vector3.Normalize(Vehicle.Position - lastBikePos) * (Vehicle.Speed) + Vector3.WorldDown
                     Player.Character.Task.ClearAllImmediately()
                     Player.Character.ForceRagdoll(2000, True)
-                    Player.Character.ApplyForce(cache)
+                    Player.Character.ApplyForce(throwForce)
                 End If
             ElseIf (GTA.Game.isKeyPressed(Keys.O)) Then
                 If (distGroundInBetween > 2) Then
